@@ -7,6 +7,7 @@ cd "$(dirname "$0")/.."
 dotnet build -v q -nologo stubs/StandInStudio
 dotnet build -v q -nologo src
 studio=$(mktemp -d)
+# Mono keeps the LocalMachine hive (version 4's AVRToolsPath) in the stand-in folder, not /etc.
 export MONO_IOMAP=all MONO_REGISTRY_PATH="$studio/registry"
 echo "stand-in install: $(mono stubs/StandInStudio/bin/Debug/net48/StandInStudio.exe "$1" "$studio")"
 cp stubs/firmware/* src/bin/Debug/net48/firmware/
