@@ -319,9 +319,9 @@ Public Class frmMain
                         cmbIndex += 1
                     End If
 
-                Else
-                    ' Every environment other than version 5 reaches this list, which holds the
-                    ' 4.x and 32-bit studio entries.
+                ElseIf bStudio4Installed = True Then
+                    ' Only version 4 reaches this list, which holds the 4.x and 32-bit studio
+                    ' entries that the mapping knows for it alone.
                     If My.Computer.FileSystem.FileExists(strFWFname0611CN) Then
                         Me.cmbFwSel.Items.Add(strIDEAVR_419)
                         cmbIndex += 1
@@ -760,8 +760,9 @@ Public Class frmMain
 
         lblFwInfo.ForeColor = Color.Purple
 
-        ' The button is enabled on any selection, whether or not a mapping matched.
-        btnUpgrade.Enabled = True
+        ' The button is enabled on any selection, whether or not a mapping matched, until an
+        ' upgrade has started.
+        btnUpgrade.Enabled = Not exitNeedConfirm
         lblFwInfo.Visible = True
     End Sub
 
@@ -779,6 +780,7 @@ Public Class frmMain
             If My.Computer.FileSystem.FileExists(Me.lblStudioVer.Text & "\extensions\Application\AVRToolsUpgrade.exe") = False Then
                 MessageBox.Show("No upgrade tool found", "Internal Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Me.Close()
+                Exit Sub
             Else
 
             End If
@@ -848,6 +850,7 @@ Public Class frmMain
             If My.Computer.FileSystem.FileExists(Me.lblStudioVer.Text & "\extensions\Application\AVRToolsUpgrade.exe") = False Then
                 MessageBox.Show("No upgrade tool found", "Internal Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Me.Close()
+                Exit Sub
             Else
 
             End If
@@ -1032,6 +1035,8 @@ Public Class frmMain
             studio5Idx = 1
             My.Computer.Registry.LocalMachine.Close()
         End If
+        If regkeyAVR4Host IsNot Nothing Then regkeyAVR4Host.Close()
+        If regkeyAVR4User IsNot Nothing Then regkeyAVR4User.Close()
 
     End Sub
 
@@ -1081,6 +1086,7 @@ Public Class frmMain
                     MessageBox.Show(ex.Message, "read regitrykey error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 My.Computer.Registry.CurrentUser.Close()
+                regkeyAVR5User.Close()
             End If
         End If
 
@@ -1131,6 +1137,7 @@ Public Class frmMain
                     MessageBox.Show(ex.Message, "read regitrykey error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
                 My.Computer.Registry.CurrentUser.Close()
+                regkeyAVR6User.Close()
             End If
         End If
     End Sub

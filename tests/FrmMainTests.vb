@@ -87,11 +87,12 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub ChoosingVersion6_ReadsItsRootAndOffersCNOnly()
+    Public Sub ChoosingVersion6_ReadsItsRootAndOffersCNWithItsOwnEntriesOnly()
         Dim root As String = StandInStudio.Lay("6", studio)
         Using form As frmMain = Show()
-            Choose(form, "6")
+            Choose(form, "6", "radCN")
             Assert.Equal(root, form.lblStudioVer.Text)
+            Assert.Equal({"ATMELStudio 6.0.1996", "ATMELStudio 6.0.1843"}, form.cmbFwSel.Items.Cast(Of String)())
             Assert.True(form.radCN.Enabled)
             Assert.False(form.radV2.Enabled)
             Assert.False(form.rbstudio4.Enabled)
@@ -154,7 +155,7 @@ Public Class FrmMainTests
     End Sub
 
     <Fact>
-    Public Sub ChoosingAnEntry_ShowsItsImageAndTheVersion4UpgradeSwapsItIn()
+    Public Sub ChoosingAnEntry_ShowsItsImageAndTheVersion4UpgradeSwapsItInOnce()
         Dim root As String = StandInStudio.Lay("4", studio)
         Dim dat As String = Path.Combine(root, "JTAGICEmkII", "jtagicemkii.dat")
         Dim stock As String = File.ReadAllText(dat)
@@ -164,6 +165,8 @@ Public Class FrmMainTests
             Assert.True(form.btnUpgrade.Enabled)
             form.btnUpgrade.PerformClick()
             Assert.Contains(dat & " 40 bytes: " & Image("CN_V52C.dat"), UtilityLog())
+            form.cmbFwSel.SelectedItem = "AVRStudio 4.19"
+            form.btnUpgrade.PerformClick()
             Assert.Equal(Image("CN_V52C.dat"), File.ReadAllText(dat))
             Assert.Equal(stock, File.ReadAllText(dat & ".old"))
             Assert.False(form.btnUpgrade.Enabled)
