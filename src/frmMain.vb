@@ -232,10 +232,7 @@ Public Class frmMain
         ' 460-wide form give 730.
         Me.Left = (My.Computer.Screen.Bounds.Width - Me.Width) / 2
         Me.Top = (My.Computer.Screen.Bounds.Height - Me.Height) / 2
-        Dim pathAvrToolsUpgrade As String
 
-        'Set path length to max ->256 unicode characters
-        Dim strBuffer As String = New String("\"c, 256)
         Me.Text &= "-Dratavia"
 
         Me.MaximizeBox = False
@@ -772,7 +769,6 @@ Public Class frmMain
     ''' branch runs.
     ''' </summary>
     Private Sub btnUpgrade_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpgrade.Click
-        Dim pathAvrToolsUpgrade As String
         Dim procAvrToolsUpgrade As New System.Diagnostics.Process
 
         'AVRStudio 6
@@ -827,8 +823,6 @@ Public Class frmMain
                 End Try
 
             End If
-
-            pathAvrToolsUpgrade = Me.lblStudioVer.Text & "\extensions\Application\AVRToolsUpgrade.exe"
 
             Try
 
@@ -889,8 +883,6 @@ Public Class frmMain
             End If
 
 
-
-            pathAvrToolsUpgrade = Me.lblStudioVer.Text & "\extensions\Application\AVRToolsUpgrade.exe"
 
             Try
 
@@ -986,7 +978,6 @@ Public Class frmMain
 
 
         Dim studio4Idx As Long
-        Dim studio5Idx As Long
         Dim nErrIdx As Long = 0
         bForceStudio5 = False
 
@@ -1032,7 +1023,6 @@ Public Class frmMain
                 My.Computer.Registry.CurrentUser.Close()
             End If
 
-            studio5Idx = 1
             My.Computer.Registry.LocalMachine.Close()
         End If
         If regkeyAVR4Host IsNot Nothing Then regkeyAVR4Host.Close()
