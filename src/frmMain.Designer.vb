@@ -40,7 +40,7 @@ Partial Class frmMain
         Me.grpSWinfo = New System.Windows.Forms.GroupBox()
         Me.lblSWbuild = New System.Windows.Forms.Label()
         Me.lblSWver = New System.Windows.Forms.Label()
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.grpStudioSel = New System.Windows.Forms.GroupBox()
         Me.rbstudio6 = New System.Windows.Forms.RadioButton()
         Me.rbstudio5 = New System.Windows.Forms.RadioButton()
         Me.rbstudio4 = New System.Windows.Forms.RadioButton()
@@ -49,7 +49,7 @@ Partial Class frmMain
         Me.grpInfo.SuspendLayout()
         CType(Me.pctmkII, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.grpSWinfo.SuspendLayout()
-        Me.GroupBox1.SuspendLayout()
+        Me.grpStudioSel.SuspendLayout()
         Me.SuspendLayout()
         '
         'grpProductSel
@@ -221,17 +221,17 @@ Partial Class frmMain
         Me.lblSWver.TabIndex = 0
         Me.lblSWver.Text = "ver. 2.1.0"
         '
-        'GroupBox1
+        'grpStudioSel
         '
-        Me.GroupBox1.Controls.Add(Me.rbstudio6)
-        Me.GroupBox1.Controls.Add(Me.rbstudio5)
-        Me.GroupBox1.Controls.Add(Me.rbstudio4)
-        Me.GroupBox1.Location = New System.Drawing.Point(120, 9)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(311, 34)
-        Me.GroupBox1.TabIndex = 7
-        Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "AVRSutido Version"
+        Me.grpStudioSel.Controls.Add(Me.rbstudio6)
+        Me.grpStudioSel.Controls.Add(Me.rbstudio5)
+        Me.grpStudioSel.Controls.Add(Me.rbstudio4)
+        Me.grpStudioSel.Location = New System.Drawing.Point(120, 9)
+        Me.grpStudioSel.Name = "grpStudioSel"
+        Me.grpStudioSel.Size = New System.Drawing.Size(311, 34)
+        Me.grpStudioSel.TabIndex = 7
+        Me.grpStudioSel.TabStop = False
+        Me.grpStudioSel.Text = "AVRSutido Version"
         '
         'rbstudio6
         '
@@ -271,7 +271,7 @@ Partial Class frmMain
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(442, 607)
-        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.grpStudioSel)
         Me.Controls.Add(Me.grpSWinfo)
         Me.Controls.Add(Me.lblfwname)
         Me.Controls.Add(Me.txtNote)
@@ -293,8 +293,8 @@ Partial Class frmMain
         CType(Me.pctmkII, System.ComponentModel.ISupportInitialize).EndInit()
         Me.grpSWinfo.ResumeLayout(False)
         Me.grpSWinfo.PerformLayout()
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox1.PerformLayout()
+        Me.grpStudioSel.ResumeLayout(False)
+        Me.grpStudioSel.PerformLayout()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -316,7 +316,7 @@ Partial Class frmMain
     Friend WithEvents grpSWinfo As System.Windows.Forms.GroupBox
     Friend WithEvents lblSWbuild As System.Windows.Forms.Label
     Friend WithEvents lblSWver As System.Windows.Forms.Label
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents grpStudioSel As System.Windows.Forms.GroupBox
     Friend WithEvents rbstudio5 As System.Windows.Forms.RadioButton
     Friend WithEvents rbstudio4 As System.Windows.Forms.RadioButton
     Friend WithEvents rbstudio6 As System.Windows.Forms.RadioButton
