@@ -5,8 +5,8 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
-''' One test a job of frmMain, shown as the program shows it, against a stand-in install of
-''' stubs/ in a temporary working folder that holds the stand-in firmware images.
+''' Drives frmMain, shown as the program shows it, against a stand-in install of stubs/ in a
+''' temporary working folder that holds the stand-in firmware images.
 ''' </summary>
 Public Class FrmMainTests
     Implements IDisposable
